@@ -459,6 +459,158 @@ Partial Public Class HHHHH156
             End If
         End If
     End Sub
+
+    Public Sub New()
+        Me.HHHHH300 = New Dictionary(Of Integer, Byte())
+        Me.HHHHH301 = New Dictionary(Of Integer, String)
+        Me.HHHHH302 = New Dictionary(Of Integer, String)
+        Me.HHHHH303 = New Dictionary(Of Integer, UInteger)
+        Me.HHHHH304 = New Dictionary(Of Integer, UInteger)
+        Me.HHHHH305 = New Dictionary(Of Integer, String)
+        Me.HHHHH289 = New ArrayList
+        Me.HHHHH292 = New ArrayList
+        Me.HHHHH293 = New ArrayList
+    End Sub
+
+    ''' <summary>
+    ''' Reads a structure of the argument's type from HHHHH259 at the file offset and moves the
+    ''' offset past it.
+    ''' </summary>
+    Public Function HHHHHH13(Of T)(ByVal s As T, ByRef offset As Integer) As T
+        Dim size As Integer = Marshal.SizeOf(GetType(T))
+        If offset < 0 OrElse offset + size > Me.HHHHH259.Length Then Throw New ArgumentOutOfRangeException("offset")
+        Dim h As GCHandle = GCHandle.Alloc(Me.HHHHH259, GCHandleType.Pinned)
+        Try
+            s = CType(Marshal.PtrToStructure(IntPtr.Add(h.AddrOfPinnedObject(), offset), GetType(T)), T)
+        Finally
+            h.Free()
+        End Try
+        offset += size
+        Return s
+    End Function
+
+    ''' <summary>
+    ''' SectionRVA - PhysicalOffset of the section that holds the CLI header.
+    ''' </summary>
+    Public Function HHHHHH18() As Integer
+        Dim pe As Integer = BitConverter.ToInt32(Me.HHHHH259, 60)
+        Dim t As Integer = If(BitConverter.ToInt16(Me.HHHHH259, pe + 24) <> &H10B, 16, 0)
+        Dim rva As Integer = BitConverter.ToInt32(Me.HHHHH259, pe + 24 + 208 + t)
+        Dim ofs As Integer = pe + 24 + BitConverter.ToInt16(Me.HHHHH259, pe + 20)
+        For i As Integer = 1 To Me.HHHHH268.NumberOfSections
+            Dim sec As HHHHH164 = Me.HHHHHH13(New HHHHH164(), ofs)
+            If rva >= sec.SectionRVA AndAlso rva < sec.SectionRVA + Math.Max(sec.VirtualSize, sec.PhysicalSize) Then
+                Return sec.SectionRVA - sec.PhysicalOffset
+            End If
+        Next
+        Return Me.HHHHH262
+    End Function
+
+    ''' <summary>
+    ''' Reads the metadata root at the file offset and returns its stream headers, with each
+    ''' stream's Offset made a file offset. Returns no streams when the signature is not BSJB.
+    ''' </summary>
+    Public Function HHHHHH20(ByVal rootOffset As Integer) As HHHHH170()
+        Dim ofs As Integer = rootOffset
+        Dim root As HHHHH166 = Me.HHHHHH13(New HHHHH166(), ofs)
+        If root.HHHHH375 <> &H424A5342 Then Return New HHHHH170() {}
+        ofs += root.iVersionString
+        Dim header As HHHHH167 = Me.HHHHHH13(New HHHHH167(), ofs)
+        Dim streams(header.iStreams - 1) As HHHHH170
+        For i As Integer = 0 To header.iStreams - 1
+            streams(i).ofs = ofs
+            streams(i).BASE = rootOffset
+            streams(i).SS = Me.HHHHHH13(New HHHHH168(), ofs)
+            streams(i).SS.Offset += rootOffset
+            Dim name As String = StreamName(streams(i))
+            If name = "#Strings" Then Me.HHHHH272 = i
+            ofs = streams(i).ofs + 8 + ((name.Length + 4) And Not 3)
+        Next
+        Return streams
+    End Function
+
+    Private Shared Function StreamName(ByVal stream As HHHHH170) As String
+        Return System.Text.Encoding.ASCII.GetString(stream.SS.rcName).Split(Chr(0))(0)
+    End Function
+
+    ''' <summary>
+    ''' Reads the "#~" stream's header and row counts and leaves the offset at the first row.
+    ''' </summary>
+    Public Function HHHHHH21(ByRef offset As Integer) As HHHHH171()
+        For Each stream As HHHHH170 In Me.HHHHH266
+            Dim name As String = StreamName(stream)
+            If name = "#~" OrElse name = "#-" Then offset = stream.SS.Offset
+        Next
+        Dim header As HHHHH169 = Me.HHHHHH13(New HHHHH169(), offset)
+        Me.HHHHH261 = header.HHHHH383
+        Dim tables As New List(Of HHHHH171)
+        For n As Integer = 0 To 63
+            If (header.Valid(n \ 8) >> (n Mod 8) And 1) = 1 Then
+                Dim count As HHHHH172 = Me.HHHHHH13(New HHHHH172(), offset)
+                tables.Add(New HHHHH171 With {.ID = n, .Rows = CInt(count.Rows)})
+            End If
+        Next
+        Return tables.ToArray()
+    End Function
+
+    Public Sub HHHHHH22(ByVal n As Integer)
+        Me.HHHHH261 = n
+        Me.HHHHH272 = n
+    End Sub
+
+    Public Function HHHHHH30(ByVal table As Integer, ByVal row As Integer) As Integer
+        Return (table << 24) Or row
+    End Function
+
+    ''' <summary>
+    ''' Copies the method body, header and code, that starts at the file offset.
+    ''' </summary>
+    Public Function HHHHHH36(ByVal fileOffset As Integer) As Byte()
+        Dim first As Byte = Me.HHHHH259(fileOffset)
+        Dim size As Integer
+        Select Case first And 3
+            Case 2
+                size = 1 + (first >> 2)
+            Case 3
+                size = (BitConverter.ToUInt16(Me.HHHHH259, fileOffset) >> 12) * 4 + BitConverter.ToInt32(Me.HHHHH259, fileOffset + 4)
+            Case Else
+                Throw New InvalidDataException("No method body header at " & fileOffset)
+        End Select
+        Dim body(size - 1) As Byte
+        Array.Copy(Me.HHHHH259, fileOffset, body, 0, size)
+        Return body
+    End Function
+
+    ''' <summary>
+    ''' Adds to HHHHH301 the "#US" text of each ldstr in the body, keyed by its token.
+    ''' </summary>
+    Public Sub HHHHHH37(ByVal body As Byte())
+        Dim us As Integer = -1
+        For Each stream As HHHHH170 In Me.HHHHH266
+            If StreamName(stream) = "#US" Then us = stream.SS.Offset
+        Next
+        Dim i As Integer = If((body(0) And 3) = 2, 1, (BitConverter.ToUInt16(body, 0) >> 12) * 4)
+        Do While i + 4 < body.Length
+            If body(i) = &H72 AndAlso body(i + 4) = &H70 Then
+                Dim token As Integer = BitConverter.ToInt32(body, i + 1)
+                Dim pos As Integer = us + (token And &HFFFFFF)
+                Dim length As Integer = Me.HHHHH259(pos)
+                If (length And &H80) = 0 Then
+                    pos += 1
+                ElseIf (length And &HC0) = &H80 Then
+                    length = ((length And &H3F) << 8) Or Me.HHHHH259(pos + 1)
+                    pos += 2
+                Else
+                    length = ((length And &H1F) << 24) Or (CInt(Me.HHHHH259(pos + 1)) << 16) Or (CInt(Me.HHHHH259(pos + 2)) << 8) Or Me.HHHHH259(pos + 3)
+                    pos += 4
+                End If
+                Me.HHHHH301(token) = System.Text.Encoding.Unicode.GetString(Me.HHHHH259, pos, Math.Max(length - 1, 0))
+                i += 5
+            Else
+                i += 1
+            End If
+        Loop
+    End Sub
     ''' <summary>
     ''' Always returns Nothing. Parsing runs only when the optional header magic is 0x10B or 0x20B.
     ''' For any other magic, the bytes are loaded but the lists are left as they were.

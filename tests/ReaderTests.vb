@@ -1,0 +1,100 @@
+Public Class ReaderTests
+    Private Shared ReadOnly ShowMessageToken As Integer = GetType(CustomScrollableMessageBox).GetMethod("ShowMessage").MetadataToken
+
+    <Fact>
+    Public Sub ReadsTypesParametersBodiesAndLiteralsOfAnAssembly()
+        Dim reader = OwnImage.Read()
+
+        Assert.Equal("HHHHH156.HHHHH245", reader.HHHHH302(GetType(HHHHH156.HHHHH245).MetadataToken))
+        Assert.Equal("message, caption", reader.HHHHH305(ShowMessageToken))
+        Dim literal = reader.HHHHH301.First(Function(entry) entry.Value = "OK")
+        Assert.Equal(&H70, literal.Key >> 24)
+        Assert.False(reader.HHHHH273)
+    End Sub
+
+    <Fact>
+    Public Sub StoresEachMethodBodyWithItsHeader()
+        Dim reader = OwnImage.Read()
+        Dim [module] = GetType(HHHHH156).Assembly.ManifestModule
+
+        Dim tiny = 0, fat = 0
+        For Each entry In reader.HHHHH300
+            Dim il = [module].ResolveMethod(entry.Key).GetMethodBody().GetILAsByteArray()
+            Dim header = entry.Value.Length - il.Length
+            Assert.Equal(il, entry.Value.Skip(header).ToArray())
+            Assert.Equal(If(header = 1, 2, 3), entry.Value(0) And 3)
+            If header = 1 Then tiny += 1 Else fat += 1
+        Next
+        Assert.True(tiny > 0 AndAlso fat > 0)
+    End Sub
+
+    <Fact>
+    Public Sub ReadingALiteralAgainKeepsOneEntry()
+        Dim reader = OwnImage.Read()
+        Dim count = reader.HHHHH301.Count
+
+        reader.HHHHHH37(reader.HHHHH300(ShowMessageToken))
+
+        Assert.Equal(count, reader.HHHHH301.Count)
+    End Sub
+
+    <Fact>
+    Public Sub APeWithoutACliHeaderLeavesTheListsEmpty()
+        Dim bytes = IO.File.ReadAllBytes(GetType(HHHHH156).Assembly.Location)
+        Dim cliSize = BitConverter.ToInt32(bytes, 60) + 24 + 208 + 4
+        Array.Clear(bytes, cliSize, 4)
+
+        Dim reader = OwnImage.Read(bytes)
+
+        Assert.Empty(reader.HHHHH281)
+        Assert.Empty(reader.HHHHH283)
+        Assert.Empty(reader.HHHHH302)
+    End Sub
+
+    <Fact>
+    Public Sub AMetadataRootWithoutItsSignatureHasNoStreams()
+        Dim reader = OwnImage.Read()
+
+        Assert.Empty(reader.HHHHHH20(0))
+    End Sub
+
+    <Fact>
+    Public Sub WithNoBytesTheDictionariesAreOnlyCleared()
+        Dim reader As New HHHHH156()
+        reader.HHHHH302.Add(1, "left over")
+
+        reader.HHHHHH44()
+
+        Assert.Empty(reader.HHHHH302)
+        Assert.Null(reader.HHHHH281)
+    End Sub
+
+    <Theory>
+    <InlineData("lib.DLL", True)>
+    <InlineData("app.exe", False)>
+    Public Sub ADllIsToldByItsExtension(ByVal fileName As String, ByVal isDll As Boolean)
+        Dim reader As New HHHHH156()
+        reader.FileName = fileName
+        reader.HHHHH259 = IO.File.ReadAllBytes(GetType(HHHHH156).Assembly.Location)
+
+        reader.HHHHHH44()
+
+        Assert.Equal(isDll, reader.HHHHH273)
+    End Sub
+
+    <Fact>
+    Public Sub FlagDecodersKeepTheLowThreeBitsAndReadTheRest()
+        Dim method As New HHHHH156.HHHHH242(&H86)
+        Assert.True(method.HHHHH514)
+        Assert.True(method.HHHHH518)
+
+        Dim type As New HHHHH156.HHHHH243(&H81UI)
+        Assert.True(type.HHHHH521)
+        Assert.True(type.HHHHH533)
+
+        Dim field As New HHHHH156.HHHHH244(&H8016)
+        Assert.True(field.HHHHH547)
+        Assert.True(field.HHHHH548)
+        Assert.True(field.HHHHH556)
+    End Sub
+End Class
