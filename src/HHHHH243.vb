@@ -31,7 +31,7 @@ Partial Public Class HHHHH156
                 Try
                     ' A UInt16 shift count is masked to its low four bits, so 26 + 3 = 29 shifts
                     ' by 13 and keeps the low three bits. For Flags = &H0081 the result is 1.
-                    result = CType((CType((CType(Flags, UInt16) << (26 + 3)), UInt16) >> (26 + 3)), UInt16)
+                    result = CType((CType((CType(Flags And &HFFFF, UInt16) << (26 + 3)), UInt16) >> (26 + 3)), UInt16)
                     UInt16.Parse(CType(CType((Flags >> 3), UInt32) << 3, UInt32))
                 Catch ex As Exception
                 End Try

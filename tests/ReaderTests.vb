@@ -88,9 +88,10 @@ Public Class ReaderTests
         Assert.True(method.HHHHH514)
         Assert.True(method.HHHHH518)
 
-        Dim type As New HHHHH156.HHHHH243(&H81UI)
+        Dim type As New HHHHH156.HHHHH243(&H100081UI)
         Assert.True(type.HHHHH521)
         Assert.True(type.HHHHH533)
+        Assert.True(type.HHHHH538)
 
         Dim field As New HHHHH156.HHHHH244(&H8016)
         Assert.True(field.HHHHH547)
