@@ -79,9 +79,9 @@ Partial Public Class HHHHH156
         Try
             For i = 0 To HHHHH281.Count - 1
                 Dim xs1 = HHHHH281(i).IStructure
-                ' Each row's range ends where the next row's starts, so the last row has no next
-                ' row and the outer Try ends the loop there.
-                Dim xs2 = HHHHH281(i + 1).IStructure
+                ' Each row's range ends where the next row's starts; the last row's runs to the
+                ' end of the Field and MethodDef tables.
+                Dim xs2 = If(i + 1 < HHHHH281.Count, HHHHH281(i + 1).IStructure, New With {.T3 = HHHHH282.Count + 1, .T4 = HHHHH283.Count + 1})
                 Dim className As String = System.Text.Encoding.ASCII.GetString(HHHHH259, HHHHH266(HHHHH272).SS.Offset + xs1.Name, 100).Split(Chr(0))(0)
                 Try
 
@@ -122,7 +122,7 @@ Partial Public Class HHHHH156
         Try
             For i = 0 To HHHHH283.Count - 1
                 Dim xs1 = HHHHH283(i).IStructure
-                Dim xs2 = HHHHH283(i + 1).IStructure
+                Dim xs2 = If(i + 1 < HHHHH283.Count, HHHHH283(i + 1).IStructure, New With {.ParamList = HHHHH285.Count + 1})
                 Dim className As String = System.Text.Encoding.ASCII.GetString(HHHHH259, HHHHH266(HHHHH272).SS.Offset + xs1.Name, 100).Split(Chr(0))(0)
                 Dim acc As String = ""
                 Try

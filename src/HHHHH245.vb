@@ -296,11 +296,11 @@ Partial Public Class HHHHH156
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure HHHHH179 ' just pointer to namespace for type definitions <=65535
         Dim Flags As Int32
-        Dim Name As Int16
-        Dim T1 As Int16
+        Dim Name As UInt16
+        Dim T1 As UInt16
         Dim T2 As Int16             'type reference where this field "were type|Extends"
-        Dim T3 As Int16
-        Dim T4 As Int16
+        Dim T3 As UInt16
+        Dim T4 As UInt16
     End Structure
 
     ''' <summary>
@@ -313,8 +313,8 @@ Partial Public Class HHHHH156
         Dim Name As Int32
         Dim T1 As Int32
         Dim T2 As Int16         'type reference where this field "were type|Extends"
-        Dim T3 As Int16
-        Dim T4 As Int16
+        Dim T3 As UInt16
+        Dim T4 As UInt16
     End Structure
 
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
@@ -323,8 +323,8 @@ Partial Public Class HHHHH156
         Dim Name As Int32
         Dim T1 As Int32
         Dim T2 As Int16         'type reference where this field "were type|Extends"
-        Dim T3 As Int16
-        Dim T4 As Int16
+        Dim T3 As UInt16
+        Dim T4 As UInt16
     End Structure
 
     ''' <summary>
@@ -335,7 +335,7 @@ Partial Public Class HHHHH156
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure HHHHH182
         Dim Flags As Int16
-        Dim Name As Int16
+        Dim Name As UInt16
         Dim Signature As Int16
     End Structure
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
@@ -353,7 +353,7 @@ Partial Public Class HHHHH156
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure HHHHH185
         Dim Flags As Int16
-        Dim Name As Int16
+        Dim Name As UInt16
         Dim Signature As Int32
     End Structure
     ''' <summary>
@@ -365,9 +365,9 @@ Partial Public Class HHHHH156
         Dim RVA As UInt32
         Dim ImplFlags As Int16
         Dim Flags As Int16
-        Dim Name As Int16
+        Dim Name As UInt16
         Dim Signature As Int16
-        Dim ParamList As Int16
+        Dim ParamList As UInt16
     End Structure
 
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
@@ -377,7 +377,7 @@ Partial Public Class HHHHH156
         Dim Flags As Int16
         Dim Name As Int32
         Dim Signature As Int16
-        Dim ParamList As Int16
+        Dim ParamList As UInt16
     End Structure
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure HHHHH188
@@ -386,16 +386,16 @@ Partial Public Class HHHHH156
         Dim Flags As Int16
         Dim Name As Int32
         Dim Signature As Int32
-        Dim HHHHH391 As Int16
+        Dim ParamList As UInt16
     End Structure
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure HHHHH189
         Dim RVA As UInt32
         Dim ImplFlags As Int16
         Dim Flags As Int16
-        Dim Name As Int16
+        Dim Name As UInt16
         Dim Signature As Int32
-        Dim HHHHH392 As Int16
+        Dim ParamList As UInt16
     End Structure
     ''' <summary>
     ''' 6 bytes. HHHHH191 and HHHHH192 share one 8-byte layout with a 4-byte Name.
@@ -404,7 +404,7 @@ Partial Public Class HHHHH156
     Private Structure HHHHH190
         Dim Flags As Int16
         Dim HHHHH393 As Int16
-        Dim Name As Int16
+        Dim Name As UInt16
     End Structure
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure HHHHH191
@@ -545,7 +545,7 @@ Partial Public Class HHHHH156
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure HHHHH213
         Dim Flag As Int16
-        Dim Name As Int16
+        Dim Name As UInt16
         Dim HHHHH444 As Int16
     End Structure
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
@@ -557,7 +557,7 @@ Partial Public Class HHHHH156
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure HHHHH215
         Dim Flag As Int16
-        Dim Name As Int16
+        Dim Name As UInt16
         Dim HHHHH446 As Int32
     End Structure
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
@@ -668,13 +668,10 @@ Partial Public Class HHHHH156
         Dim HHHHH465() As Byte        'unknown
     End Structure
 
-    ''' <summary>
-    ''' Short reads an index above 32767 as negative.
-    ''' </summary>
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure HHHHH230
-        Dim NestedClass As Short
-        Dim EnclosingClass As Short
+        Dim NestedClass As UInt16
+        Dim EnclosingClass As UInt16
     End Structure
 
     ''' <summary>

@@ -39,6 +39,32 @@ Public Class ReaderTests
     End Sub
 
     <Fact>
+    Public Sub TheLastTypeAndTheLastMethodKeepTheirMembers()
+        Dim reader = OwnImage.Read()
+        Dim all = Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly
+        Dim types = GetType(HHHHH156).Assembly.GetTypes()
+
+        Dim lastType = types.Single(Function(t) t.MetadataToken = reader.HHHHHH30(2, reader.HHHHH281.Count))
+        Assert.Equal(lastType.Name, reader.HHHHH302(lastType.GetFields(all).First().MetadataToken))
+        Dim lastMethod = types.SelectMany(Function(t) t.GetMethods(all)).Single(Function(m) m.MetadataToken = reader.HHHHHH30(6, reader.HHHHH283.Count))
+        Assert.Equal(String.Join(", ", lastMethod.GetParameters().Select(Function(p) p.Name)), reader.HHHHH305(lastMethod.MetadataToken))
+    End Sub
+
+    <Fact>
+    Public Sub MethodsOfWideHeapsGetTheirParameters()
+        Dim reader = OwnImage.Read(fileName:=GetType(Uri).Assembly.Location)
+
+        Assert.Equal("uriString", reader.HHHHH305(GetType(Uri).GetConstructor({GetType(String)}).MetadataToken))
+    End Sub
+
+    <Fact>
+    Public Sub NameIndexesAbove32767AreReadUnsigned()
+        Dim reader = OwnImage.Read(fileName:=GetType(Microsoft.VisualBasic.Constants).Assembly.Location)
+
+        Assert.EndsWith(".AssemblyInfo", reader.HHHHH302(GetType(Microsoft.VisualBasic.ApplicationServices.AssemblyInfo).MetadataToken))
+    End Sub
+
+    <Fact>
     Public Sub APeWithoutACliHeaderLeavesTheListsEmpty()
         Dim bytes = IO.File.ReadAllBytes(GetType(HHHHH156).Assembly.Location)
         Dim cliSize = BitConverter.ToInt32(bytes, 60) + 24 + 208 + 4
