@@ -73,11 +73,17 @@ Public Class MainForm
     End Function
 
     ''' <summary>
-    ''' The #Strings entry at the index, up to its NUL.
+    ''' The #Strings entry at the index, up to its NUL. A name that can't be read is left empty,
+    ''' and its error message is added to HHHHH258 on its own line.
     ''' </summary>
     Private Shared Function ReadName(ByVal reader As HHHHH156, ByVal index As Integer) As String
         Dim start As Integer = reader.HHHHH266(reader.HHHHH272).SS.Offset + index
-        Return System.Text.Encoding.ASCII.GetString(reader.HHHHH259, start, Array.IndexOf(reader.HHHHH259, CByte(0), start) - start)
+        Try
+            Return System.Text.Encoding.ASCII.GetString(reader.HHHHH259, start, Array.IndexOf(reader.HHHHH259, CByte(0), start) - start)
+        Catch ex As Exception
+            reader.HHHHH258 &= ex.Message & vbCrLf
+            Return ""
+        End Try
     End Function
 
     ''' <summary>

@@ -15,4 +15,16 @@ Public Class MainFormTests
         Assert.Contains(rows, Function(row) row.StartsWith("08  caption="))
         Assert.Contains(rows, Function(row) row.StartsWith("23  DisplayText="))
     End Sub
+
+    <Fact>
+    Public Sub NamesThatCannotBeReadLeaveEveryRowListed()
+        Dim reader = OwnImage.Read(fileName:=GetType(Uri).Assembly.Location)
+        Dim errors = reader.HHHHH258
+
+        Dim rows = MainForm.BuildRows(reader)
+
+        Assert.NotEqual(errors, reader.HHHHH258)
+        Assert.Equal(reader.HHHHH281.Count + reader.HHHHH282.Count + reader.HHHHH283.Count + reader.HHHHH285.Count + reader.HHHHH288.Count, rows.Count)
+        Assert.Contains("02  Uri|", rows.Single(Function(row) row.EndsWith("=" & GetType(Uri).MetadataToken)))
+    End Sub
 End Class
