@@ -77,8 +77,8 @@ Public Class MainForm
     ''' and its error message is added to HHHHH258 on its own line.
     ''' </summary>
     Private Shared Function ReadName(ByVal reader As HHHHH156, ByVal index As Integer) As String
-        Dim start As Integer = reader.HHHHH266(reader.HHHHH272).SS.Offset + index
         Try
+            Dim start As Integer = reader.HHHHH266(reader.HHHHH272).SS.Offset + index
             Return System.Text.Encoding.ASCII.GetString(reader.HHHHH259, start, Array.IndexOf(reader.HHHHH259, CByte(0), start) - start)
         Catch ex As Exception
             reader.HHHHH258 &= ex.Message & vbCrLf
