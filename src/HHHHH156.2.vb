@@ -55,8 +55,6 @@ Partial Public Class HHHHH156
             Else
                 Me.HHHHH273 = False
             End If
-            ' HHHHH289, HHHHH292 and HHHHH293 are not created here. Tables 0x18, 0x2A and 0x2B add
-            ' to whatever instances they already hold.
             Me.HHHHH280 = New ArrayList
             Me.HHHHH281 = New ArrayList
             Me.HHHHH282 = New ArrayList
@@ -66,8 +64,11 @@ Partial Public Class HHHHH156
             Me.HHHHH286 = New ArrayList
             Me.HHHHH287 = New ArrayList
             Me.HHHHH288 = New ArrayList
+            Me.HHHHH289 = New ArrayList
             Me.HHHHH290 = New ArrayList
             Me.HHHHH291 = New ArrayList
+            Me.HHHHH292 = New ArrayList
+            Me.HHHHH293 = New ArrayList
 
             ' HHHHH160 is read at the offset taken from the field PE of the first header, so the
             ' order of these two reads matters.
@@ -326,6 +327,9 @@ Partial Public Class HHHHH156
                                     For r As Integer = 0 To sh.Rows - 1
                                         Dim z As HHHHH206 = Me.HHHHHH13(New HHHHH206(), T2)
                                     Next
+                                Case &H10
+                                    ' FieldLayout rows: a 4-byte offset and a 2-byte Field index.
+                                    T2 += sh.Rows * 6
                                 Case &H11
                                     For r As Integer = 0 To sh.Rows - 1
                                         Select Case Me.HHHHH261
@@ -428,6 +432,13 @@ Partial Public Class HHHHH156
                                                 Me.HHHHHH13(New HHHHH227(), T2)
                                         End Select
                                     Next
+                                Case &H26
+                                    ' File rows: 4-byte flags, a #Strings name and a #Blob hash.
+                                    T2 += sh.Rows * (4 + If((Me.HHHHH261 And 1) = 1, 4, 2) + If((Me.HHHHH261 And 4) = 4, 4, 2))
+                                Case &H27
+                                    ' ExportedType rows: 4-byte flags and TypeDefId, two #Strings
+                                    ' names and a 2-byte Implementation index.
+                                    T2 += sh.Rows * (10 + 2 * If((Me.HHHHH261 And 1) = 1, 4, 2))
                                 Case &H28
                                     For r As Integer = 0 To sh.Rows - 1
                                         Me.HHHHHH13(New HHHHH229(), T2)
@@ -450,6 +461,7 @@ Partial Public Class HHHHH156
                             End Select
                         Next
                     Catch ex As Exception
+                        Me.HHHHH258 &= ex.Message & vbCrLf
                     End Try
                     ' These calls run even when the table loop stopped early on an exception, so
                     ' they may see only part of the lists.
@@ -467,9 +479,6 @@ Partial Public Class HHHHH156
         Me.HHHHH303 = New Dictionary(Of Integer, UInteger)
         Me.HHHHH304 = New Dictionary(Of Integer, UInteger)
         Me.HHHHH305 = New Dictionary(Of Integer, String)
-        Me.HHHHH289 = New ArrayList
-        Me.HHHHH292 = New ArrayList
-        Me.HHHHH293 = New ArrayList
     End Sub
 
     ''' <summary>
@@ -618,7 +627,7 @@ Partial Public Class HHHHH156
     Public Function HHHHHH45() As Object
         Dim fName As New OpenFileDialog
         fName.Filter = "*.exe & *.dll|*.exe;*.dll"
-        fName.InitialDirectory = Environment.SpecialFolder.System.ToString()
+        fName.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.System)
         ' Several files can be selected, but only FileName, the first of them, is used.
         fName.Multiselect = True
         ' Cancelling ends the whole application through End, not just this call.
@@ -647,7 +656,7 @@ Partial Public Class HHHHH156
         If Me.HHHHH259.Length > &H64 Then
             Dim dlg As New SaveFileDialog
             dlg.Filter = "*.exe & *.dll|*.exe;*.dll"
-            dlg.InitialDirectory = Environment.SpecialFolder.System.ToString()
+            dlg.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.System)
             ' The loaded path is offered as the default name, so accepting the dialog unchanged
             ' overwrites the source file.
             dlg.FileName = Me.FileName

@@ -51,13 +51,11 @@ Partial Public Class HHHHH156
             Dim enclosingName As String = ""
             Try
                 enclosingName = System.Text.Encoding.ASCII.GetString(HHHHH259, HHHHH266(HHHHH272).SS.Offset + xs.T1, 100).Split(Chr(0))(0)
-                ' Keeps parts 1 to 3 of a dotted name; for example, "A.B.C.D" becomes "B.C.D".
+                ' Keeps every part of a dotted name; for example, "A.B.C.D" stays "A.B.C.D".
                 If enclosingName.Length > 2 Then
                     Dim tempStr = enclosingName.Split(".")
                     enclosingName = ""
-                    enclosingName = tempStr(1)
-                    enclosingName &= "." & tempStr(2)
-                    enclosingName &= "." & tempStr(3)
+                    enclosingName = String.Join(".", tempStr)
                 End If
 
             Catch ex As Exception

@@ -52,9 +52,9 @@ Partial Public Class HHHHH156
                 HHHHH551 = CType(ba(7), Boolean)
                 HHHHH557 = CType(ba(8), Boolean)
                 HHHHH552 = CType(ba(9), Boolean)
-                HHHHH554 = CType(ba(10), Boolean)
-                HHHHH555 = CType(ba(12), Boolean)
-                HHHHH553 = CType(ba(13), Boolean)
+                HHHHH553 = CType(ba(10), Boolean)
+                HHHHH554 = CType(ba(12), Boolean)
+                HHHHH555 = CType(ba(13), Boolean)
                 HHHHH556 = CType(ba(15), Boolean)
             Catch ex As Exception
             End Try

@@ -10,7 +10,7 @@ Public Class MainFormTests
         Assert.Equal("CustomScrollableMessageBox.ShowMessage", fields(2))
         Assert.Equal("message, caption", fields(3))
 
-        Assert.Contains("02  CustomScrollableMessageBox|Private Concrete Class=" & GetType(CustomScrollableMessageBox).MetadataToken, rows)
+        Assert.Contains("02  WELDEVIA.CustomScrollableMessageBox|Private Concrete Class=" & GetType(CustomScrollableMessageBox).MetadataToken, rows)
         Assert.Contains(rows, Function(row) row.StartsWith("04  CustomColorCheckedListBox._displayText|Private="))
         Assert.Contains(rows, Function(row) row.StartsWith("08  caption="))
         Assert.Contains(rows, Function(row) row.StartsWith("23  DisplayText="))
@@ -25,6 +25,6 @@ Public Class MainFormTests
 
         Assert.NotEqual(errors, reader.HHHHH258)
         Assert.Equal(reader.HHHHH281.Count + reader.HHHHH282.Count + reader.HHHHH283.Count + reader.HHHHH285.Count + reader.HHHHH288.Count, rows.Count)
-        Assert.Contains("02  Uri|", rows.Single(Function(row) row.EndsWith("=" & GetType(Uri).MetadataToken)))
+        Assert.Contains("02  System.Uri|", rows.Single(Function(row) row.EndsWith("=" & GetType(Uri).MetadataToken)))
     End Sub
 End Class

@@ -10,6 +10,10 @@ Public Class ReaderTests
         Dim literal = reader.HHHHH301.First(Function(entry) entry.Value = "OK")
         Assert.Equal(&H70, literal.Key >> 24)
         Assert.False(reader.HHHHH273)
+
+        Dim semantics = reader.HHHHH289.Count
+        reader.HHHHHH44()
+        Assert.Equal(semantics, reader.HHHHH289.Count)
     End Sub
 
     <Fact>
@@ -61,7 +65,19 @@ Public Class ReaderTests
     Public Sub NameIndexesAbove32767AreReadUnsigned()
         Dim reader = OwnImage.Read(fileName:=GetType(Microsoft.VisualBasic.Constants).Assembly.Location)
 
-        Assert.EndsWith(".AssemblyInfo", reader.HHHHH302(GetType(Microsoft.VisualBasic.ApplicationServices.AssemblyInfo).MetadataToken))
+        Assert.Equal("Microsoft.VisualBasic.ApplicationServices.AssemblyInfo", reader.HHHHH302(GetType(Microsoft.VisualBasic.ApplicationServices.AssemblyInfo).MetadataToken))
+    End Sub
+
+    <Theory>
+    <InlineData("System.Threading.Tasks.Dataflow.dll")>
+    <InlineData("System.Xaml.dll")>
+    Public Sub FieldLayoutAndExportedTypeRowsAreSkippedBeforeTheNestedClasses(ByVal fileName As String)
+        Dim path = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Object).Assembly.Location), fileName)
+        Dim nested = Reflection.Assembly.LoadFile(path).GetTypes().First(Function(t) t.IsNested AndAlso Not t.DeclaringType.IsNested)
+
+        Dim rows = MainForm.BuildRows(OwnImage.Read(fileName:=path))
+
+        Assert.StartsWith("02  " & nested.DeclaringType.Name & "." & nested.Name & "|", rows.Single(Function(row) row.EndsWith("=" & nested.MetadataToken)))
     End Sub
 
     <Fact>
@@ -119,9 +135,12 @@ Public Class ReaderTests
         Assert.True(type.HHHHH533)
         Assert.True(type.HHHHH538)
 
-        Dim field As New HHHHH156.HHHHH244(&H8016)
+        Dim field As New HHHHH156.HHHHH244(&H9416)
         Assert.True(field.HHHHH547)
         Assert.True(field.HHHHH548)
         Assert.True(field.HHHHH556)
+        Assert.True(field.HHHHH553)
+        Assert.True(field.HHHHH554)
+        Assert.False(field.HHHHH555)
     End Sub
 End Class
