@@ -240,11 +240,6 @@ Public Class CustomColorCheckedListBox
             Dim args As New System.Windows.Forms.DrawItemEventArgs(e.Graphics, e.Font, e.Bounds, e.Index, state, foreColor, backColor)
             MyBase.OnDrawItem(args)
 
-            ' This is drawn after the base call so the focus rectangle is not painted over.
-            If (e.State And DrawItemState.Focus) = DrawItemState.Focus Then
-                e.DrawFocusRectangle()
-            End If
-
             ' With five or more fields the segment layout is used. Otherwise the first field is
             ' read as a kind code and a name.
             If parts.Length > 4 Then
@@ -415,6 +410,10 @@ Public Class CustomColorCheckedListBox
                 Catch ex As Exception
                 End Try
 
+            End If
+            ' This is drawn last so the fills above do not paint over the focus rectangle.
+            If (e.State And DrawItemState.Focus) = DrawItemState.Focus Then
+                e.DrawFocusRectangle()
             End If
         End If
     End Sub

@@ -35,6 +35,10 @@ Public Class CustomScrollableMessageBox
         ' Pressing Enter closes the dialog with OK.
         f.AcceptButton = okButton
 
-        Return f.ShowDialog()
+        Try
+            Return f.ShowDialog()
+        Finally
+            f.Dispose()
+        End Try
     End Function
 End Class
