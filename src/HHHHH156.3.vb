@@ -1,25 +1,25 @@
 Imports System.Runtime.InteropServices
 
-Partial Public Class HHHHH156
+Partial Public Class AssemblyReader
     ''' <summary>
     ''' Size:=16 equals the fields' 4+4+2+2+2+2 bytes. Size only sets a minimum, so an added field
     ''' grows the struct past 16.
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode, Pack:=1, size:=16)>
     Structure HHHHH234
-        Dim HHHHH468 As Int32                  'Token Class
-        Dim HHHHH469 As Int32                  'Implementation Token
-        Dim HHHHH470 As Int16                  'Declaration Token
-        Dim HHHHH471 As Int16                  'MethodDef Token
+        Dim TokenClass As Int32                  'Token Class
+        Dim ImplementationToken As Int32                  'Implementation Token
+        Dim DeclarationToken As Int16                  'Declaration Token
+        Dim MethodDefToken As Int16                  'MethodDef Token
         Dim HHHHH472 As Int16
         Dim HHHHH473 As Int16
     End Structure
 
     <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode, Pack:=1, size:=16)>
     Structure HHHHH235
-        Dim HHHHH474 As Int32               'Visibility Mask
-        Dim HHHHH475 As Int32               'Visibility
-        Dim HHHHH476 As Int32               'Parent Token
+        Dim VisibilityMask As Int32               'Visibility Mask
+        Dim Visibility As Int32               'Visibility
+        Dim ParentToken As Int32               'Parent Token
         Dim HHHHH477 As Int32
     End Structure
 
@@ -42,8 +42,8 @@ Partial Public Class HHHHH156
         Structure HHHHH247
             Dim Flags As Int16
             Dim HHHHH562 As Int16
-            Dim HHHHH563 As Byte       'classfile
-            Dim HHHHH564 As Int16    'table token
+            Dim ClassFile As Byte       'classfile
+            Dim TableToken As Int16    'table token
             Dim HHHHH565 As Byte
             Dim ClassToken As Int32
         End Structure
@@ -84,7 +84,7 @@ Partial Public Class HHHHH156
     ''' </summary>
     Structure HHHHH239
         Dim HHHHH493 As Int32
-        Dim SI As HHHHH164
+        Dim SI As ImageSectionHeader
     End Structure
 
     <StructLayout(LayoutKind.Sequential, Pack:=1)>

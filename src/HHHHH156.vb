@@ -1,110 +1,110 @@
-Partial Public Class HHHHH156
-    Public HHHHH258 As String
-    Public HHHHH259 As Byte()
-    Public HHHHH266 As HHHHH170()
-    Public HHHHH272 As Integer
-    Public HHHHH281 As ArrayList
-    Public HHHHH283 As ArrayList
-    Public HHHHH285 As ArrayList
-    Public HHHHH291 As ArrayList
-    Public HHHHH302 As Dictionary(Of Integer, String)
-    Public HHHHH303 As Dictionary(Of Integer, UInteger)
-    Public HHHHH304 As Dictionary(Of Integer, UInteger)
-    Public HHHHH305 As Dictionary(Of Integer, String)
+Partial Public Class AssemblyReader
+    Public Errors As String
+    Public Image As Byte()
+    Public Streams As StreamEntry()
+    Public StringsIndex As Integer
+    Public TypeDefs As ArrayList
+    Public Methods As ArrayList
+    Public Params As ArrayList
+    Public NestedClasses As ArrayList
+    Public TypeNames As Dictionary(Of Integer, String)
+    Public FieldOwnerFlags As Dictionary(Of Integer, UInteger)
+    Public FieldOwners As Dictionary(Of Integer, UInteger)
+    Public ParamNames As Dictionary(Of Integer, String)
 
-    Public Sub HHHHHH42()
-        For i = 0 To HHHHH291.Count - 1
-            Dim xs = HHHHH291(i).IStructure
+    Public Sub ReadTypeNames()
+        For i = 0 To NestedClasses.Count - 1
+            Dim nestedRow = NestedClasses(i).Row
             Try
                 ' Names are read as up to 100 ASCII bytes and cut at the first NUL, so longer
                 ' names are truncated.
-                Dim embClassName As String = System.Text.Encoding.ASCII.GetString(HHHHH259, HHHHH266(HHHHH272).SS.Offset + HHHHH281(xs.NestedClass - 1).IStructure.Name, 100).Split(Chr(0))(0)
-                Dim enclosingClassName As String = System.Text.Encoding.ASCII.GetString(HHHHH259, HHHHH266(HHHHH272).SS.Offset + HHHHH281(xs.EnclosingClass - 1).IStructure.Name, 100).Split(Chr(0))(0)
+                Dim embClassName As String = System.Text.Encoding.ASCII.GetString(Image, Streams(StringsIndex).Header.Offset + TypeDefs(nestedRow.NestedClass - 1).Row.Name, 100).Split(Chr(0))(0)
+                Dim enclosingClassName As String = System.Text.Encoding.ASCII.GetString(Image, Streams(StringsIndex).Header.Offset + TypeDefs(nestedRow.EnclosingClass - 1).Row.Name, 100).Split(Chr(0))(0)
 
                 Dim outStr As String = ""
-                Dim outID = HHHHHH30(2, xs.NestedClass)
-                Dim outEnclosedID = HHHHHH30(2, xs.EnclosingClass)
+                Dim outID = MakeToken(2, nestedRow.NestedClass)
+                Dim outEnclosedID = MakeToken(2, nestedRow.EnclosingClass)
 
-                If xs.EnclosingClass > 0 Then
+                If nestedRow.EnclosingClass > 0 Then
                     outStr = enclosingClassName & "." & embClassName
                 End If
 
                 Dim tStr As String = ""
                 ' When an entry already exists, the enclosing name is put in front of it, so
                 ' deeper nesting builds a longer dotted name.
-                If HHHHH302.TryGetValue(outID, tStr) Then
-                    HHHHH302(outID) = enclosingClassName & "." & tStr
+                If TypeNames.TryGetValue(outID, tStr) Then
+                    TypeNames(outID) = enclosingClassName & "." & tStr
                 Else
-                    HHHHH302.Add(outID, outStr)
+                    TypeNames.Add(outID, outStr)
                 End If
 
 
             Catch ex As Exception
                 ' Each error message is appended on its own line.
-                HHHHH258 &= ex.Message & vbCrLf
+                Errors &= ex.Message & vbCrLf
             End Try
         Next
 
-        For i = 0 To HHHHH281.Count - 1
-            Dim xs = HHHHH281(i).IStructure
-            Dim className As String = System.Text.Encoding.ASCII.GetString(HHHHH259, HHHHH266(HHHHH272).SS.Offset + xs.Name, 100).Split(Chr(0))(0)
-            Dim enclosingName As String = ""
+        For i = 0 To TypeDefs.Count - 1
+            Dim typeDef = TypeDefs(i).Row
+            Dim className As String = System.Text.Encoding.ASCII.GetString(Image, Streams(StringsIndex).Header.Offset + typeDef.Name, 100).Split(Chr(0))(0)
+            Dim namespaceName As String = ""
             Try
-                enclosingName = System.Text.Encoding.ASCII.GetString(HHHHH259, HHHHH266(HHHHH272).SS.Offset + xs.T1, 100).Split(Chr(0))(0)
+                namespaceName = System.Text.Encoding.ASCII.GetString(Image, Streams(StringsIndex).Header.Offset + typeDef.TypeNamespace, 100).Split(Chr(0))(0)
                 ' Keeps every part of a dotted name; for example, "A.B.C.D" stays "A.B.C.D".
-                If enclosingName.Length > 2 Then
-                    Dim tempStr = enclosingName.Split(".")
-                    enclosingName = ""
-                    enclosingName = String.Join(".", tempStr)
+                If namespaceName.Length > 2 Then
+                    Dim tempStr = namespaceName.Split(".")
+                    namespaceName = ""
+                    namespaceName = String.Join(".", tempStr)
                 End If
 
             Catch ex As Exception
             End Try
 
-            If enclosingName.Length > 1 Then
-                className = enclosingName & "." & className
-                Dim iID = HHHHHH30(2, HHHHH281(i).ID + 1)
+            If namespaceName.Length > 1 Then
+                className = namespaceName & "." & className
+                Dim iID = MakeToken(2, TypeDefs(i).ID + 1)
                 Dim tStr As String = ""
-                If HHHHH302.TryGetValue(iID, tStr) Then
+                If TypeNames.TryGetValue(iID, tStr) Then
                     ' Overwrites any nested name stored by the first loop.
-                    HHHHH302(iID) = className
+                    TypeNames(iID) = className
                 Else
-                    HHHHH302.Add(iID, className)
+                    TypeNames.Add(iID, className)
                 End If
             End If
         Next
 
         Try
-            For i = 0 To HHHHH281.Count - 1
-                Dim xs1 = HHHHH281(i).IStructure
+            For i = 0 To TypeDefs.Count - 1
+                Dim typeDef = TypeDefs(i).Row
                 ' Each row's range ends where the next row's starts; the last row's runs to the
                 ' end of the Field and MethodDef tables.
-                Dim xs2 = If(i + 1 < HHHHH281.Count, HHHHH281(i + 1).IStructure, New With {.T3 = HHHHH282.Count + 1, .T4 = HHHHH283.Count + 1})
-                Dim className As String = System.Text.Encoding.ASCII.GetString(HHHHH259, HHHHH266(HHHHH272).SS.Offset + xs1.Name, 100).Split(Chr(0))(0)
+                Dim nextTypeDef = If(i + 1 < TypeDefs.Count, TypeDefs(i + 1).Row, New With {.FieldList = Fields.Count + 1, .MethodList = Methods.Count + 1})
+                Dim className As String = System.Text.Encoding.ASCII.GetString(Image, Streams(StringsIndex).Header.Offset + typeDef.Name, 100).Split(Chr(0))(0)
                 Try
 
                     ' Each row owns the list rows from its own start up to one before the next
                     ' row's start; for example, starts 5 and 8 give rows 5, 6 and 7. Equal starts
                     ' mean no rows.
-                    For z As Integer = Math.Min(xs1.T3, xs2.T3) To Math.Max(xs1.T3, xs2.T3 - 1)
-                        Dim ID = HHHHHH30(4, z)
-                        If (Not (xs1.T3 = xs2.T3)) Then
+                    For z As Integer = Math.Min(typeDef.FieldList, nextTypeDef.FieldList) To Math.Max(typeDef.FieldList, nextTypeDef.FieldList - 1)
+                        Dim ID = MakeToken(4, z)
+                        If (Not (typeDef.FieldList = nextTypeDef.FieldList)) Then
                             ' Add throws on a key that is already present, and the Catch then
                             ' drops the rest of this row's range.
-                            HHHHH302.Add(ID, className)
-                            HHHHH303.Add(ID, xs1.Flags)
-                            Dim iID = HHHHHH30(2, i + 1)
-                            HHHHH304.Add(ID, iID)
+                            TypeNames.Add(ID, className)
+                            FieldOwnerFlags.Add(ID, typeDef.Flags)
+                            Dim iID = MakeToken(2, i + 1)
+                            FieldOwners.Add(ID, iID)
                         End If
                     Next
 
                 Catch ex As Exception
                 End Try
                 Try
-                    For z As Integer = Math.Min(xs1.T4, xs2.T4) To Math.Max(xs1.T4, xs2.T4 - 1)
-                        Dim ID = HHHHHH30(6, z)
-                        If (Not (xs1.T4 = xs2.T4)) Then
-                            HHHHH302.Add(ID, className)
+                    For z As Integer = Math.Min(typeDef.MethodList, nextTypeDef.MethodList) To Math.Max(typeDef.MethodList, nextTypeDef.MethodList - 1)
+                        Dim ID = MakeToken(6, z)
+                        If (Not (typeDef.MethodList = nextTypeDef.MethodList)) Then
+                            TypeNames.Add(ID, className)
                         End If
                     Next
 
@@ -116,18 +116,18 @@ Partial Public Class HHHHH156
         End Try
     End Sub
 
-    Public Sub HHHHHH43()
+    Public Sub ReadParamNames()
         Try
-            For i = 0 To HHHHH283.Count - 1
-                Dim xs1 = HHHHH283(i).IStructure
-                Dim xs2 = If(i + 1 < HHHHH283.Count, HHHHH283(i + 1).IStructure, New With {.ParamList = HHHHH285.Count + 1})
-                Dim className As String = System.Text.Encoding.ASCII.GetString(HHHHH259, HHHHH266(HHHHH272).SS.Offset + xs1.Name, 100).Split(Chr(0))(0)
+            For i = 0 To Methods.Count - 1
+                Dim methodDef = Methods(i).Row
+                Dim nextMethodDef = If(i + 1 < Methods.Count, Methods(i + 1).Row, New With {.ParamList = Params.Count + 1})
+                Dim methodName As String = System.Text.Encoding.ASCII.GetString(Image, Streams(StringsIndex).Header.Offset + methodDef.Name, 100).Split(Chr(0))(0)
                 Dim acc As String = ""
                 Try
-                    Dim ID = HHHHHH30(6, i + 1)
-                    For z As Integer = Math.Min(xs1.ParamList, xs2.ParamList) To Math.Max(xs1.ParamList, xs2.ParamList - 1)
-                        If (Not (xs1.ParamList = xs2.ParamList)) Then
-                            Dim tStr = System.Text.Encoding.ASCII.GetString(HHHHH259, HHHHH266(HHHHH272).SS.Offset + HHHHH285(z - 1).IStructure.Name, 100).Split(Chr(0))(0)
+                    Dim ID = MakeToken(6, i + 1)
+                    For z As Integer = Math.Min(methodDef.ParamList, nextMethodDef.ParamList) To Math.Max(methodDef.ParamList, nextMethodDef.ParamList - 1)
+                        If (Not (methodDef.ParamList = nextMethodDef.ParamList)) Then
+                            Dim tStr = System.Text.Encoding.ASCII.GetString(Image, Streams(StringsIndex).Header.Offset + Params(z - 1).Row.Name, 100).Split(Chr(0))(0)
                             ' Parameters with empty names are left out of the list.
                             If tStr.Length > 0 Then
                                 acc &= ", " & tStr
@@ -138,7 +138,7 @@ Partial Public Class HHHHH156
                     ' Strips the leading ", ". If no parameter had a name, acc is empty, Substring
                     ' throws, and nothing is added for this method.
                     acc = acc.Substring(2, acc.Length - 2)
-                    HHHHH305.Add(ID, acc)
+                    ParamNames.Add(ID, acc)
                 Catch ex As Exception
                 End Try
             Next

@@ -1,20 +1,20 @@
 Imports System.BitConverter
 Imports System.Collections
 
-Partial Public Class HHHHH156
-    Partial Public Structure HHHHH242
-        Public HHHHH508 As Boolean 'public
-        Public HHHHH509 As Boolean 'private
-        Public HHHHH510 As Boolean 'protected
-        Public HHHHH511 As Boolean 'internal
-        Public HHHHH512 As Boolean 'ReuseSlot
-        Public HHHHH513 As Boolean 'Rtspeciatname
-        Public HHHHH514 As Boolean 'Pinvokeimpl
-        Public HHHHH515 As Boolean 'HasSecurity
-        Public HHHHH516 As Boolean 'RequereSecObject
-        Public HHHHH517 As Boolean 'Unmanagedexport
-        Public HHHHH518 As Boolean 'Synchronized
-        Public HHHHH519 As Boolean 'have import table
+Partial Public Class AssemblyReader
+    Partial Public Structure MethodFlags
+        Public IsPublic As Boolean 'public
+        Public IsPrivate As Boolean 'private
+        Public IsProtected As Boolean 'protected
+        Public IsInternal As Boolean 'internal
+        Public IsReuseSlot As Boolean 'ReuseSlot
+        Public IsRTSpecialName As Boolean 'Rtspeciatname
+        Public IsPinvokeImpl As Boolean 'Pinvokeimpl
+        Public HasSecurity As Boolean 'HasSecurity
+        Public RequireSecObject As Boolean 'RequereSecObject
+        Public IsUnmanagedExport As Boolean 'Unmanagedexport
+        Public IsSynchronized As Boolean 'Synchronized
+        Public HasImportTable As Boolean 'have import table
 
         Public Sub New(ByVal Flags As UInt16)
             Try
@@ -30,22 +30,22 @@ Partial Public Class HHHHH156
                 ' Only values 0 to 6 have a case, so a result of 7 leaves all seven of these flags
                 ' False.
                 Select Case result
-                    Case &H0 : HHHHH508 = True
-                    Case &H1 : HHHHH509 = True
-                    Case &H2 : HHHHH510 = True
-                    Case &H3 : HHHHH511 = True
-                    Case &H4 : HHHHH512 = True
-                    Case &H5 : HHHHH513 = True
-                    Case &H6 : HHHHH514 = True
+                    Case &H0 : IsPublic = True
+                    Case &H1 : IsPrivate = True
+                    Case &H2 : IsProtected = True
+                    Case &H3 : IsInternal = True
+                    Case &H4 : IsReuseSlot = True
+                    Case &H5 : IsRTSpecialName = True
+                    Case &H6 : IsPinvokeImpl = True
                 End Select
                 ' GetBytes gives two bytes, lowest first, so ba(n) is bit n of Flags, with indexes
                 ' 0 to 15.
                 Dim ba As New BitArray(GetBytes(Flags))
-                HHHHH515 = CType(ba(4), Boolean)
-                HHHHH516 = CType(ba(5), Boolean)
-                HHHHH517 = CType(ba(6), Boolean)
-                HHHHH518 = CType(ba(7), Boolean)
-                HHHHH519 = CType(ba(11), Boolean) 'has import table
+                HasSecurity = CType(ba(4), Boolean)
+                RequireSecObject = CType(ba(5), Boolean)
+                IsUnmanagedExport = CType(ba(6), Boolean)
+                IsSynchronized = CType(ba(7), Boolean)
+                HasImportTable = CType(ba(11), Boolean) 'has import table
             Catch ex As Exception
             End Try
         End Sub

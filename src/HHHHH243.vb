@@ -1,29 +1,29 @@
 Imports System.BitConverter
 Imports System.Collections
 
-Partial Public Class HHHHH156
-    Public Structure HHHHH243
-        Public HHHHH520 As Boolean 'PrivateScope
-        Public HHHHH521 As Boolean 'Private
-        Public HHHHH522 As Boolean 'FamANDAssem
-        Public HHHHH523 As Boolean 'Assembly
-        Public HHHHH524 As Boolean 'Family
-        Public HHHHH525 As Boolean 'FamORAssem
-        Public HHHHH526 As Boolean 'Public
-        Public HHHHH527 As Boolean 'MaskAccess
-        Public HHHHH528 As Boolean 'Concerete
-        Public HHHHH529 As Boolean 'Sealed
-        Public HHHHH530 As Boolean 'Abstract
-        Public HHHHH531 As Boolean 'Class
-        Public HHHHH532 As Boolean 'Valuedtype
-        Public HHHHH533 As Boolean 'SpeciallName
-        Public HHHHH534 As Boolean 'BeforeFieldInit
-        Public HHHHH535 As Boolean 'Enum
-        Public HHHHH536 As Boolean 'Struct
-        Public HHHHH537 As Boolean 'Delegate
-        Public HHHHH538 As Boolean 'unknown
-        Public HHHHH539 As Boolean 'InitLocal
-        Public HHHHH540 As Boolean 'valid managed module
+Partial Public Class AssemblyReader
+    Public Structure TypeFlags
+        Public IsPrivateScope As Boolean 'PrivateScope
+        Public IsPrivate As Boolean 'Private
+        Public IsFamANDAssem As Boolean 'FamANDAssem
+        Public IsAssembly As Boolean 'Assembly
+        Public IsFamily As Boolean 'Family
+        Public IsFamORAssem As Boolean 'FamORAssem
+        Public IsPublic As Boolean 'Public
+        Public IsMaskAccess As Boolean 'MaskAccess
+        Public IsConcrete As Boolean 'Concerete
+        Public IsSealed As Boolean 'Sealed
+        Public IsAbstract As Boolean 'Abstract
+        Public IsClass As Boolean 'Class
+        Public IsValueType As Boolean 'Valuedtype
+        Public IsSpecialName As Boolean 'SpeciallName
+        Public IsBeforeFieldInit As Boolean 'BeforeFieldInit
+        Public IsEnum As Boolean 'Enum
+        Public IsStruct As Boolean 'Struct
+        Public IsDelegate As Boolean 'Delegate
+        Public IsUnknown As Boolean 'unknown
+        Public IsInitLocal As Boolean 'InitLocal
+        Public IsValidManagedModule As Boolean 'valid managed module
 
         Public Sub New(ByVal Flags As UInt32)
             Try
@@ -38,38 +38,38 @@ Partial Public Class HHHHH156
                 ' Value 7 has a case here, so every result from 0 to 7 sets exactly one of these
                 ' eight flags.
                 Select Case result
-                    Case &H0 : HHHHH520 = True
-                    Case &H1 : HHHHH521 = True
-                    Case &H2 : HHHHH522 = True
-                    Case &H3 : HHHHH523 = True
-                    Case &H4 : HHHHH524 = True
-                    Case &H5 : HHHHH525 = True
-                    Case &H6 : HHHHH526 = True
-                    Case &H7 : HHHHH527 = True
+                    Case &H0 : IsPrivateScope = True
+                    Case &H1 : IsPrivate = True
+                    Case &H2 : IsFamANDAssem = True
+                    Case &H3 : IsAssembly = True
+                    Case &H4 : IsFamily = True
+                    Case &H5 : IsFamORAssem = True
+                    Case &H6 : IsPublic = True
+                    Case &H7 : IsMaskAccess = True
                 End Select
                 ' Four bytes from GetBytes give ba indexes 0 to 31, so ba(18) and ba(20) stay in
                 ' range.
                 Dim ba As New BitArray(GetBytes(Flags))
                 ' A Boolean compared with 0 is True only when clear, so this holds only when bits
                 ' 3 and 4 are both clear.
-                If ba(3) = 0 And ba(4) = 0 Then HHHHH528 = True
-                HHHHH529 = CType(ba(3), Boolean) 'sealed
-                HHHHH530 = CType(ba(4), Boolean) 'abstract
-                ' Once this point is reached, exactly one of HHHHH531 and HHHHH532 is set, chosen
+                If ba(3) = 0 And ba(4) = 0 Then IsConcrete = True
+                IsSealed = CType(ba(3), Boolean) 'sealed
+                IsAbstract = CType(ba(4), Boolean) 'abstract
+                ' Once this point is reached, exactly one of IsClass and IsValueType is set, chosen
                 ' by bit 5.
                 If CType(ba(5), Boolean) = True Then
-                    HHHHH532 = True
+                    IsValueType = True
                 Else
-                    HHHHH531 = True
+                    IsClass = True
                 End If
-                HHHHH533 = CType(ba(7), Boolean)
-                HHHHH534 = CType(ba(8), Boolean) 'static ctor
-                HHHHH535 = CType(ba(10), Boolean) 'enum
-                HHHHH536 = CType(ba(12), Boolean) 'struct
-                HHHHH537 = CType(ba(13), Boolean) 'delegate
-                HHHHH539 = CType(ba(11), Boolean) 'init local
-                HHHHH540 = CType(ba(18), Boolean) 'valid managed module
-                HHHHH538 = CType(ba(20), Boolean) 'final instance constructor
+                IsSpecialName = CType(ba(7), Boolean)
+                IsBeforeFieldInit = CType(ba(8), Boolean) 'static ctor
+                IsEnum = CType(ba(10), Boolean) 'enum
+                IsStruct = CType(ba(12), Boolean) 'struct
+                IsDelegate = CType(ba(13), Boolean) 'delegate
+                IsInitLocal = CType(ba(11), Boolean) 'init local
+                IsValidManagedModule = CType(ba(18), Boolean) 'valid managed module
+                IsUnknown = CType(ba(20), Boolean) 'final instance constructor
             Catch ex As Exception
             End Try
         End Sub

@@ -19,12 +19,12 @@ Public Class MainFormTests
     <Fact>
     Public Sub NamesThatCannotBeReadLeaveEveryRowListed()
         Dim reader = OwnImage.Read(fileName:=GetType(Uri).Assembly.Location)
-        Dim errors = reader.HHHHH258
+        Dim errors = reader.Errors
 
         Dim rows = MainForm.BuildRows(reader)
 
-        Assert.NotEqual(errors, reader.HHHHH258)
-        Assert.Equal(reader.HHHHH281.Count + reader.HHHHH282.Count + reader.HHHHH283.Count + reader.HHHHH285.Count + reader.HHHHH288.Count, rows.Count)
+        Assert.NotEqual(errors, reader.Errors)
+        Assert.Equal(reader.TypeDefs.Count + reader.Fields.Count + reader.Methods.Count + reader.Params.Count + reader.Properties.Count, rows.Count)
         Assert.Contains("02  System.Uri|", rows.Single(Function(row) row.EndsWith("=" & GetType(Uri).MetadataToken)))
     End Sub
 End Class
