@@ -28,8 +28,6 @@ Partial Public Class AssemblyReader
     Public ImplMaps As ArrayList
     Public GenericParams As ArrayList
     Public MethodSpecs As ArrayList
-    Partial Public Structure MethodFlags
-    End Structure
     ''' <summary>
     ''' Keyed by MakeToken(6, row number). When a key repeats, the first body stored is kept.
     ''' </summary>
@@ -73,18 +71,12 @@ Partial Public Class AssemblyReader
             ' order of these two reads matters.
             Me.DosHeader = Me.ReadStructure(New ImageDosHeader(), 0)
             Me.PeHeader = Me.ReadStructure(New PeFileHeader(), Me.DosHeader.PE)
-            Dim t As Integer = 0
-            Dim T1 As Integer
-
-            'ImageOptionalHeader\Magic
-            If Me.PeHeader.Machine <> &H8664 Then
-                T1 = Me.PeHeader.Machine
-            End If
+            Dim pe32PlusShift As Integer = 0
             ' The word at 60 is the offset of the PE signature. Adding 4 for the signature and 20
             ' for the file header gives the start of the optional header. Any magic other than
             ' 0x10B is treated as PE32+, whose data directories start 16 bytes later.
             If BitConverter.ToInt16(Me.Image, BitConverter.ToInt32(Me.Image, 60) + 24) <> &H10B Then
-                t = 16
+                pe32PlusShift = 16
             End If
 
             Dim cursor As Integer = BitConverter.ToInt32(Me.Image, 60) + 24
@@ -106,7 +98,7 @@ Partial Public Class AssemblyReader
             ' PE-32 size = 208, PE-64 size = 224
             'Entries = 15
             'RVA + 4 = size
-            cursor = cursor + 208 + t
+            cursor = cursor + 208 + pe32PlusShift
             ' cursor now points at data directory entry 14, the CLI header. Its second dword is the
             ' size. A size of zero means there is no managed metadata, and the lists stay empty.
             If (BitConverter.ToInt32(Me.Image, cursor + 4) > 0) Then
@@ -127,9 +119,6 @@ Partial Public Class AssemblyReader
                 If (Me.Streams.Length <> 0) Then
                     Me.StreamsRootOffset = cursor
                     Try
-                        Dim TypeCount As Integer = 0
-                        Dim FieldCount As Integer = 0
-                        Dim EventCount As Integer = 0
                         Dim tables As TableInfo() = Me.ReadTablesHeader(cursor)
 
                         ' Tables are laid out back to back in ID order, and cursor moves forward only
@@ -168,7 +157,6 @@ Partial Public Class AssemblyReader
                                         ' subtracting the row size gives the row's start. The
                                         ' stored index r is zero based.
                                         Me.TypeRefs.Add(New TableRow(cursor - Marshal.SizeOf(record), Me.Streams(Me.StringsIndex).Header.Offset, record, r))
-                                        FieldCount += 1
                                     Next
                                 Case &H2
                                     For r As Integer = 0 To tableEntry.Rows - 1
@@ -183,7 +171,6 @@ Partial Public Class AssemblyReader
                                         End Select
 
                                         Me.TypeDefs.Add(New TableRow(cursor - Marshal.SizeOf(record), Me.Streams(Me.StringsIndex).Header.Offset, record, r))
-                                        FieldCount += 1
                                     Next
                                 Case &H4
                                     For r As Integer = 0 To tableEntry.Rows - 1
@@ -200,7 +187,6 @@ Partial Public Class AssemblyReader
                                         End Select
 
                                         Me.Fields.Add(New TableRow(cursor - Marshal.SizeOf(record), Me.Streams(Me.StringsIndex).Header.Offset, record, r))
-                                        EventCount += 1
                                     Next
                                 Case &H6
                                     For r As Integer = 0 To tableEntry.Rows - 1
@@ -245,7 +231,6 @@ Partial Public Class AssemblyReader
 
                                         End Try
 
-                                        TypeCount += 1
                                     Next
                                 Case &H8
                                     For r As Integer = 0 To tableEntry.Rows - 1
@@ -260,12 +245,11 @@ Partial Public Class AssemblyReader
                                         End Select
 
                                         Me.Params.Add(New TableRow(cursor - Marshal.SizeOf(record), Me.Streams(Me.StringsIndex).Header.Offset, record, r))
-                                        EventCount += 1
                                     Next
                                 Case &H9
                                     For r As Integer = 0 To tableEntry.Rows - 1
                                         ' This row is read only to move cursor past this table.
-                                        Dim rec_Property As InterfaceImplRow = Me.ReadStructure(New InterfaceImplRow(), cursor)
+                                        Me.ReadStructure(New InterfaceImplRow(), cursor)
                                     Next
                                 Case &HA
                                     For r As Integer = 0 To tableEntry.Rows - 1
@@ -320,11 +304,11 @@ Partial Public Class AssemblyReader
                                     Next
                                 Case &HE
                                     For r As Integer = 0 To tableEntry.Rows - 1
-                                        Dim z As DeclSecurityRow = Me.ReadStructure(New DeclSecurityRow(), cursor)
+                                        Me.ReadStructure(New DeclSecurityRow(), cursor)
                                     Next
                                 Case &HF
                                     For r As Integer = 0 To tableEntry.Rows - 1
-                                        Dim z As ClassLayoutRow = Me.ReadStructure(New ClassLayoutRow(), cursor)
+                                        Me.ReadStructure(New ClassLayoutRow(), cursor)
                                     Next
                                 Case &H10
                                     ' FieldLayout rows: a 4-byte offset and a 2-byte Field index.
@@ -340,7 +324,7 @@ Partial Public Class AssemblyReader
                                     Next
                                 Case &H12
                                     For r As Integer = 0 To tableEntry.Rows - 1
-                                        Dim rec_TypeSpec As EventMapRow = Me.ReadStructure(New EventMapRow(), cursor)
+                                        Me.ReadStructure(New EventMapRow(), cursor)
                                     Next
                                 Case &H14
                                     For r As Integer = 0 To tableEntry.Rows - 1
@@ -353,7 +337,7 @@ Partial Public Class AssemblyReader
                                     Next
                                 Case &H15
                                     For r As Integer = 0 To tableEntry.Rows - 1
-                                        Dim rec_Method As PropertyMapRow = Me.ReadStructure(New PropertyMapRow(), cursor)
+                                        Me.ReadStructure(New PropertyMapRow(), cursor)
                                     Next
                                 Case &H17
                                     For r As Integer = 0 To tableEntry.Rows - 1
@@ -377,7 +361,7 @@ Partial Public Class AssemblyReader
                                     Next
                                 Case &H19
                                     For r As Integer = 0 To tableEntry.Rows - 1
-                                        Dim rec_MemberRef As MethodImplRow = Me.ReadStructure(New MethodImplRow(), cursor)
+                                        Me.ReadStructure(New MethodImplRow(), cursor)
 
                                     Next
                                 Case &H1A
@@ -411,7 +395,7 @@ Partial Public Class AssemblyReader
                                     Next
                                 Case &H1D
                                     For r As Integer = 0 To tableEntry.Rows - 1
-                                        Dim record As FieldRVARow = Me.ReadStructure(New FieldRVARow(), cursor)
+                                        Me.ReadStructure(New FieldRVARow(), cursor)
                                     Next
                                 Case &H20
                                     For r As Integer = 0 To tableEntry.Rows - 1
@@ -502,8 +486,8 @@ Partial Public Class AssemblyReader
     ''' </summary>
     Public Function CliSectionRvaDelta() As Integer
         Dim pe As Integer = BitConverter.ToInt32(Me.Image, 60)
-        Dim t As Integer = If(BitConverter.ToInt16(Me.Image, pe + 24) <> &H10B, 16, 0)
-        Dim rva As Integer = BitConverter.ToInt32(Me.Image, pe + 24 + 208 + t)
+        Dim pe32PlusShift As Integer = If(BitConverter.ToInt16(Me.Image, pe + 24) <> &H10B, 16, 0)
+        Dim rva As Integer = BitConverter.ToInt32(Me.Image, pe + 24 + 208 + pe32PlusShift)
         Dim ofs As Integer = pe + 24 + BitConverter.ToInt16(Me.Image, pe + 20)
         For i As Integer = 1 To Me.PeHeader.NumberOfSections
             Dim sec As ImageSectionHeader = Me.ReadStructure(New ImageSectionHeader(), ofs)
@@ -638,8 +622,8 @@ Partial Public Class AssemblyReader
             Me.Image = File.ReadAllBytes(fName.FileName)
             ' A file shorter than 64 bytes makes BitConverter throw here, after FileName and the
             ' bytes have already been replaced.
-            Dim t = BitConverter.ToInt32(Me.Image, 60) + 24
-            Select Case BitConverter.ToInt16(Me.Image, t)
+            Dim magicOffset = BitConverter.ToInt32(Me.Image, 60) + 24
+            Select Case BitConverter.ToInt16(Me.Image, magicOffset)
 
                 Case &H10B, &H20B
                     Me.ParseImage()
