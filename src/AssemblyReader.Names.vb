@@ -23,7 +23,6 @@ Partial Public Class AssemblyReader
 
                 Dim outStr As String = ""
                 Dim outID = MakeToken(2, nestedRow.NestedClass)
-                Dim outEnclosedID = MakeToken(2, nestedRow.EnclosingClass)
 
                 If nestedRow.EnclosingClass > 0 Then
                     outStr = enclosingClassName & "." & embClassName
@@ -51,13 +50,6 @@ Partial Public Class AssemblyReader
             Dim namespaceName As String = ""
             Try
                 namespaceName = System.Text.Encoding.ASCII.GetString(Image, Streams(StringsIndex).Header.Offset + typeDef.TypeNamespace, 100).Split(Chr(0))(0)
-                ' Keeps every part of a dotted name; for example, "A.B.C.D" stays "A.B.C.D".
-                If namespaceName.Length > 2 Then
-                    Dim tempStr = namespaceName.Split(".")
-                    namespaceName = ""
-                    namespaceName = String.Join(".", tempStr)
-                End If
-
             Catch ex As Exception
             End Try
 
