@@ -28,8 +28,7 @@ Partial Public Class AssemblyReader
                 Try
                     ' This keeps the low three bits as a value from 0 to 7. For Flags = &H0016 the
                     ' result is 6, and bit 4 also sets IsStatic.
-                    result = CType(Flags << 13, UInt16) >> 13
-                    UInt16.Parse(CType((Flags >> 3) << 3, UInt16))
+                    result = Flags << 13 >> 13
                 Catch ex As Exception
                 End Try
 
@@ -46,16 +45,16 @@ Partial Public Class AssemblyReader
                 ' Assignments follow bit order, not declaration order: bit 8 feeds HasFieldRVA and
                 ' bit 9 feeds IsReuseSlot. Bits 11 and 14 are read by nothing.
                 Dim ba As New BitArray(GetBytes(Flags))
-                IsStatic = CType(ba(4), Boolean)
-                IsInitOnly = CType(ba(5), Boolean)
-                IsLiteral = CType(ba(6), Boolean)
-                IsNotSerialized = CType(ba(7), Boolean)
-                HasFieldRVA = CType(ba(8), Boolean)
-                IsReuseSlot = CType(ba(9), Boolean)
-                IsRTSpecialName = CType(ba(10), Boolean)
-                HasFieldMarshal = CType(ba(12), Boolean)
-                IsPinvokeImpl = CType(ba(13), Boolean)
-                HasDefault = CType(ba(15), Boolean)
+                IsStatic = ba(4)
+                IsInitOnly = ba(5)
+                IsLiteral = ba(6)
+                IsNotSerialized = ba(7)
+                HasFieldRVA = ba(8)
+                IsReuseSlot = ba(9)
+                IsRTSpecialName = ba(10)
+                HasFieldMarshal = ba(12)
+                IsPinvokeImpl = ba(13)
+                HasDefault = ba(15)
             Catch ex As Exception
             End Try
         End Sub

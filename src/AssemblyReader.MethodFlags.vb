@@ -22,8 +22,7 @@ Partial Public Class AssemblyReader
                 Try
                     ' This keeps the low three bits: shifting a UInt16 left 13 drops the rest, and
                     ' shifting back restores them. For Flags = &H0086 the result is 6.
-                    result = CType((CType((CType((Flags << 13), UInt16) >> 13), UInt16)), UShort)
-                    UInt16.Parse(CType(CType((Flags >> 3), UInt16) << 3, UInt16))
+                    result = Flags << 13 >> 13
                 Catch ex As Exception
                 End Try
 
@@ -41,11 +40,11 @@ Partial Public Class AssemblyReader
                 ' GetBytes gives two bytes, lowest first, so ba(n) is bit n of Flags, with indexes
                 ' 0 to 15.
                 Dim ba As New BitArray(GetBytes(Flags))
-                HasSecurity = CType(ba(4), Boolean)
-                RequireSecObject = CType(ba(5), Boolean)
-                IsUnmanagedExport = CType(ba(6), Boolean)
-                IsSynchronized = CType(ba(7), Boolean)
-                HasImportTable = CType(ba(11), Boolean) 'has import table
+                HasSecurity = ba(4)
+                RequireSecObject = ba(5)
+                IsUnmanagedExport = ba(6)
+                IsSynchronized = ba(7)
+                HasImportTable = ba(11) 'has import table
             Catch ex As Exception
             End Try
         End Sub

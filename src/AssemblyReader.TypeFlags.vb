@@ -31,8 +31,7 @@ Partial Public Class AssemblyReader
                 Try
                     ' A UInt16 shift count is masked to its low four bits, so 26 + 3 = 29 shifts
                     ' by 13 and keeps the low three bits. For Flags = &H0081 the result is 1.
-                    result = CType((CType((CType(Flags And &HFFFF, UInt16) << (26 + 3)), UInt16) >> (26 + 3)), UInt16)
-                    UInt16.Parse(CType(CType((Flags >> 3), UInt32) << 3, UInt32))
+                    result = CType(Flags And &HFFFF, UInt16) << (26 + 3) >> (26 + 3)
                 Catch ex As Exception
                 End Try
                 ' Value 7 has a case here, so every result from 0 to 7 sets exactly one of these
@@ -53,23 +52,23 @@ Partial Public Class AssemblyReader
                 ' A Boolean compared with 0 is True only when clear, so this holds only when bits
                 ' 3 and 4 are both clear.
                 If ba(3) = 0 And ba(4) = 0 Then IsConcrete = True
-                IsSealed = CType(ba(3), Boolean) 'sealed
-                IsAbstract = CType(ba(4), Boolean) 'abstract
+                IsSealed = ba(3) 'sealed
+                IsAbstract = ba(4) 'abstract
                 ' Once this point is reached, exactly one of IsClass and IsValueType is set, chosen
                 ' by bit 5.
-                If CType(ba(5), Boolean) = True Then
+                If ba(5) Then
                     IsValueType = True
                 Else
                     IsClass = True
                 End If
-                IsSpecialName = CType(ba(7), Boolean)
-                IsBeforeFieldInit = CType(ba(8), Boolean) 'static ctor
-                IsEnum = CType(ba(10), Boolean) 'enum
-                IsStruct = CType(ba(12), Boolean) 'struct
-                IsDelegate = CType(ba(13), Boolean) 'delegate
-                IsInitLocal = CType(ba(11), Boolean) 'init local
-                IsValidManagedModule = CType(ba(18), Boolean) 'valid managed module
-                IsUnknown = CType(ba(20), Boolean) 'final instance constructor
+                IsSpecialName = ba(7)
+                IsBeforeFieldInit = ba(8) 'static ctor
+                IsEnum = ba(10) 'enum
+                IsStruct = ba(12) 'struct
+                IsDelegate = ba(13) 'delegate
+                IsInitLocal = ba(11) 'init local
+                IsValidManagedModule = ba(18) 'valid managed module
+                IsUnknown = ba(20) 'final instance constructor
             Catch ex As Exception
             End Try
         End Sub
