@@ -257,7 +257,7 @@ Partial Public Class AssemblyReader
     End Structure
 
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
-    Private Structure ModuleRowWideStringsBlob       'assembly table
+    Private Structure ModuleRowWideStringsBlob
         <MarshalAs(UnmanagedType.ByValArray, SizeConst:=12)>
         Dim Data() As Byte        'unknown
     End Structure
@@ -419,7 +419,7 @@ Partial Public Class AssemblyReader
         Dim Name As Int32
     End Structure
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
-    Private Structure InterfaceImplRow 'class layout table
+    Private Structure InterfaceImplRow
         Dim ClassIndex As Int16
         Dim InterfaceIndex As Int16
     End Structure
@@ -434,20 +434,20 @@ Partial Public Class AssemblyReader
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure MemberRefRowWideStrings
-        Dim ClassIndex As Int16 'class_offset - this table only on class with explicit data layout
-        Dim Name As Int32 'size of class
+        Dim ClassIndex As Int16
+        Dim Name As Int32
         Dim Signature As Int16
     End Structure
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure MemberRefRowWideStringsBlob
-        Dim ClassIndex As Int32 'class_offset - this table only on class with explicit data layout
-        Dim Name As Int32 'size of class
+        Dim ClassIndex As Int32
+        Dim Name As Int32
         Dim Signature As Int32
     End Structure
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure MemberRefRowWideBlob
-        Dim ClassIndex As Int32 'class_offset - this table only on class with explicit data layout
-        Dim Name As Int16 'size of class
+        Dim ClassIndex As Int32
+        Dim Name As Int16
         Dim Signature As Int32
     End Structure
     ''' <summary>
@@ -455,15 +455,15 @@ Partial Public Class AssemblyReader
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure ConstantRow
-        Dim ElementType As Byte 'class_offset - this table only on class with explicit data layout
-        Dim Padding As Byte 'size of class
+        Dim ElementType As Byte
+        Dim Padding As Byte
         Dim Parent As Int16
         Dim Value As Int16
     End Structure
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure ConstantRowWideBlob
-        Dim ElementType As Byte 'class_offset - this table only on class with explicit data layout
-        Dim Padding As Byte 'size of class
+        Dim ElementType As Byte
+        Dim Padding As Byte
         Dim Parent As Int16
         Dim Value As Int32
     End Structure
@@ -695,8 +695,8 @@ Partial Public Class AssemblyReader
 
     <StructLayout(LayoutKind.Sequential, Pack:=1)>
     Private Structure MethodSpecRow
-        Dim Method As UInt16 'reference scope
-        Dim Instantiation As UInt16 'resolutionscope
+        Dim Method As UInt16
+        Dim Instantiation As UInt16
     End Structure
 
 End Class
