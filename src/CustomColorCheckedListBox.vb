@@ -102,11 +102,6 @@ Public Class CustomColorCheckedListBox
                 Catch ex As Exception
 
                 End Try
-                Try
-                    Dim extra = parts(4)
-                Catch ex As Exception
-
-                End Try
 
                 Dim IsPublic As Boolean = False
                 Dim IsPrivate As Boolean = False
