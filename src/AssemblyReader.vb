@@ -102,10 +102,8 @@ Partial Public Class AssemblyReader
             ' cursor now points at data directory entry 14, the CLI header. Its second dword is the
             ' size. A size of zero means there is no managed metadata, and the lists stay empty.
             If (BitConverter.ToInt32(Me.Image, cursor + 4) > 0) Then
-                ' The value from CliSectionRvaDelta replaces the estimate whenever the two differ.
-                If (Me.RvaDelta <> Me.CliSectionRvaDelta()) Then
-                    Me.RvaDelta = Me.CliSectionRvaDelta()
-                End If
+                ' The value from CliSectionRvaDelta, the section that holds the CLI header, replaces the estimate.
+                Me.RvaDelta = Me.CliSectionRvaDelta()
                 cursor = BitConverter.ToInt32(Me.Image, cursor) - Me.RvaDelta
                 ' Within the CLI header, offset 8 holds the metadata directory and offset 20 holds
                 ' the entry point token.
